@@ -119,7 +119,7 @@ Partial Class HatchForm
         Me.pattern_name.Name = "pattern_name"
         Me.pattern_name.Size = New System.Drawing.Size(77, 13)
         Me.pattern_name.TabIndex = 2
-        Me.pattern_name.Text = "ANSI 31"
+        Me.pattern_name.Text = "ANSI31"
         '
         'Label_angle
         '
