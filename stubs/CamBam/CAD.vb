@@ -7,7 +7,6 @@ Namespace CamBam.CAD
 
     Public Enum Units
         Millimeters
-        Inches
     End Enum
 
     Public MustInherit Class Entity
