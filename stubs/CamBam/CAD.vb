@@ -12,7 +12,10 @@ Namespace CamBam.CAD
     Public MustInherit Class Entity
         Public Transform As Matrix4x4F = Matrix4x4F.Identity()
 
-        Public MustOverride Function Clone() As Entity
+        ''' <summary>A shallow copy, enough for the shapes that hold only numbers and text.</summary>
+        Public Overridable Function Clone() As Entity
+            Return MemberwiseClone()
+        End Function
 
         ''' <summary>The entity's outline as polylines, for drawing it.</summary>
         Friend MustOverride Function Curves() As Polyline()
@@ -173,10 +176,6 @@ Namespace CamBam.CAD
             Return {p}
         End Function
 
-        Public Overrides Function Clone() As Entity
-            Return MemberwiseClone()
-        End Function
-
         Friend Overrides Function Curves() As Polyline()
             Return ConvertToPolylines(True)
         End Function
@@ -192,10 +191,6 @@ Namespace CamBam.CAD
             p.Add(X + Radius, Y, 0, 1)
             p.Add(X - Radius, Y, 0, 1)
             Return {p}
-        End Function
-
-        Public Overrides Function Clone() As Entity
-            Return MemberwiseClone()
         End Function
 
         Friend Overrides Function Curves() As Polyline()
@@ -267,10 +262,6 @@ Namespace CamBam.CAD
                 Next
             End Using
             Return RegionUtils.PolylinesToRegions(outlines.ToArray, New List(Of Polyline), New List(Of Polyline))
-        End Function
-
-        Public Overrides Function Clone() As Entity
-            Return MemberwiseClone()
         End Function
 
         Friend Overrides Function Curves() As Polyline()
