@@ -100,4 +100,21 @@ Module Host
         Return (Math.Atan2(b.Y - a.Y, b.X - a.X) * 180 / Math.PI + 360) Mod 180
     End Function
 
+    ''' <summary>The centres of the whole SQUARE symbols (side 2 x 1.5, spacing 4 x 1.5) in a 60 x 60 square.</summary>
+    Function SymbolCentres(ByVal staggered As Boolean) As PointF()
+        Dim sq As Polyline = Square(0, 0, 60)
+        Dim ui As CamBamUI = Start(sq)
+        RunDialog(ui, Sub(f)
+                          Pick(f, 9)
+                          Type(f, "TextBox_angle", "0", "TextBox_size", "2", "TextBox_scale", "1.5", "TextBox_X_spacing", "4", "TextBox_Y_spacing", "4")
+                          Ctl(f, "CheckBox_decalage").Checked = staggered
+                          Click(f, "Button_ok")
+                      End Sub)
+        Dim symbols() As Polyline = Pieces(Hatches(ui, 1).Single)
+        Assert.All(symbols, Sub(p) Assert.Equal(p.GetPerimeter, LengthIn(p, sq), 3))
+        Dim whole = symbols.Where(Function(p) Math.Abs(p.GetPerimeter - 12) < 0.001).ToArray
+        Assert.NotEmpty(whole)
+        Return whole.Select(Function(p) New PointF((p.Points.Min(Function(i) i.X) + p.Points.Max(Function(i) i.X)) / 2, (p.Points.Min(Function(i) i.Y) + p.Points.Max(Function(i) i.Y)) / 2)).ToArray
+    End Function
+
 End Module

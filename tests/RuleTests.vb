@@ -19,7 +19,7 @@ Public Class RuleTests
 
     <Fact>
     Sub StaggeredRowsShiftEverySecondRowByHalfAColumn()
-        Dim rows = New JobTests().SymbolCentres(True).GroupBy(Function(c) Math.Round(c.Y)).OrderBy(Function(g) g.Key).ToArray
+        Dim rows = SymbolCentres(True).GroupBy(Function(c) Math.Round(c.Y)).OrderBy(Function(g) g.Key).ToArray
         Assert.True(rows.Length > 2)
         For i As Integer = 0 To rows.Length - 1
             Dim shift As Double = If(i Mod 2 = 0, 0, 3)
