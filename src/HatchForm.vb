@@ -156,11 +156,11 @@ Public Class HatchForm
 
         End If
 
-        RunHatch()
-        PreviewExist = True
+        ' Only a run that recorded an undo point leaves a preview to roll back.
+        PreviewExist = RunHatch()
 
     End Sub
-    Private Sub RunHatch()
+    Private Function RunHatch() As Boolean
 
         'init variables
         HatchFillEngine.HATCHTYPE = pattern_name.Text
@@ -187,9 +187,9 @@ Public Class HatchForm
             HatchFillEngine.TOL = 0.002
         End If
         'run
-        HatchPlugin.MakeObjectsList()
+        Return HatchPlugin.MakeObjectsList()
 
-    End Sub
+    End Function
     Private Sub HideControls()
         Label_spacing.Visible = False
         Label_X.Visible = False

@@ -59,13 +59,15 @@ Public Class HatchPlugin
     myform = New HatchForm
     CamBam.ThisApplication.TopWindow.AddOwnedForm(myform)
     myform.ShowDialog()
+    CamBam.ThisApplication.TopWindow.RemoveOwnedForm(myform)
+    myform.Dispose()
   End Sub
 
   ''' <summary>
   ''' Reads the live selection, not select_ent, and hands the closed shapes and text to the fill
-  ''' engine.
+  ''' engine. Returns whether it recorded an undo point.
   ''' </summary>
-  Public Shared Sub MakeObjectsList()
+  Public Shared Function MakeObjectsList() As Boolean
     Dim cr As CamBam.CAD.Circle
     Dim pl As CamBam.CAD.Polyline
     Dim polys() As CamBam.CAD.Polyline
@@ -135,11 +137,12 @@ Public Class HatchPlugin
       Next
     End If
     ' With nothing fillable, no undo point is made and the file stays unmodified.
-    If pPolys.Count = 0 And RRegions.Count = 0 Then Exit Sub
+    If pPolys.Count = 0 And RRegions.Count = 0 Then Return False
     ' The undo point is recorded before the fill runs, so the layer's prior state is captured.
     CamBamUI.MainUI.UndoBuffer.AddUndoPoint("Hatch")
     CamBamUI.MainUI.UndoBuffer.Add(CamBamUI.MainUI.ActiveView.CADFile.ActiveLayer.Entities)
     CamBamUI.MainUI.ActiveView.CADFile.Modified = True
     HatchFillEngine.FillPolyRegion(pPolys, RRegions)
-  End Sub
+    Return True
+  End Function
 End Class

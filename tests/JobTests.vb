@@ -139,6 +139,16 @@ Public Class JobTests
         RunDialog(ui, Sub(f) Click(f, "Button_ok"))
         Assert.Equal({open}, ui.ActiveView.CADFile.ActiveLayer.Entities)
         Assert.False(ui.ActiveView.CADFile.Modified)
+        ' A preview that fills nothing leaves no step to roll back, so Cancel keeps an earlier one.
+        Dim sq As Polyline = Square(0, 0, 10)
+        ui.UndoBuffer.AddUndoPoint("Earlier")
+        ui.UndoBuffer.Add(ui.ActiveView.CADFile.ActiveLayer.Entities)
+        ui.ActiveView.CADFile.Add(sq)
+        RunDialog(ui, Sub(f)
+                          Click(f, "Button_preview")
+                          Click(f, "Button_cancel")
+                      End Sub)
+        Assert.Equal({open, sq}, ui.ActiveView.CADFile.ActiveLayer.Entities)
     End Sub
 
     <Fact>
