@@ -617,7 +617,6 @@ Public Class HatchFillEngine
     Public Shared Function Poly2Region(ByVal Plist As List(Of Polyline)) As Region
 
         Dim reg As New Region
-        Dim head As Integer = 0
 
         If Plist.Count > 0 Then
             reg.OuterCurve = Plist(0)
